@@ -22,10 +22,10 @@ Public Class Form1Tests
         "$GPRMC,012345,A,3540.1234,N,13945.1234,E,0.0,0.0,161226,,,A*6B" & vbCrLf
     Private Const Timeout As Integer = 30000
 
-    Private ReadOnly Dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+    Private ReadOnly Folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
 
     Private Function WriteLog(name As String) As String
-        Dim full = Path.Combine(Dir, name)
+        Dim full = Path.Combine(Folder, name)
         File.WriteAllText(full, Log)
         Return full
     End Function
@@ -35,7 +35,7 @@ Public Class Form1Tests
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Directory.Delete(Dir, True)
+        Directory.Delete(Folder, True)
     End Sub
 
     <Fact>
