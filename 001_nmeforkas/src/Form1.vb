@@ -69,6 +69,7 @@ Public Class Form1
                     ' The output goes next to the input, with "_new" before the first ".NME" in
                     ' the path, so C:\log\A.NME becomes C:\log\A_new.NME.
                     st = st.Insert(st.IndexOf(".NME"), "_new")
+                    File.Delete(st)
                     Do
                         s = reader.ReadLine()
                         ' ReadLine drops the line ending, so two bytes are added back per line on
@@ -76,7 +77,7 @@ Public Class Form1
                         If s IsNot Nothing Then numBytesRead += (s.Length + 2) ' \r\n
                         ' Percent of the file read so far, for example 500 of 2000 bytes gives 25,
                         ' matching the 0 to 100 range set in Form1_Load.
-                        p = CInt((numBytesRead * 100) / fileLength)
+                        p = If(fileLength > 0, CInt((Math.Min(numBytesRead, fileLength) * 100) / fileLength), 100)
                         BackgroundWorker1.ReportProgress(p)
                         If s IsNot Nothing Then
                             strs = s.Split(",".ToCharArray, 20)
@@ -84,16 +85,16 @@ Public Class Form1
                             ' field 2, GLL in field 1, RMC in field 3.
                             If strs(0) = "$GPGGA" Then
                                 '未測位だと空なので、空でなければ書き込む
-                                If strs(2) <> "" Then
-                                    ' Opened in append mode, so running the same file again adds
-                                    ' to an existing _new file rather than replacing it.
+                                If strs.Length > 2 AndAlso strs(2) <> "" Then
+                                    ' Opened in append mode, as each line opens the file again; an
+                                    ' earlier _new file was deleted before the first line.
                                     Using Writer As New StreamWriter(st, True) 'true=挿入、falseは上書き
                                         Writer.Write(s & vbCrLf)
                                     End Using
                                 End If
                             ElseIf strs(0) = "$GPGLL" Then
                                 '未測位だと空なので、空でなければ書き込む
-                                If strs(1) <> "" Then
+                                If strs.Length > 1 AndAlso strs(1) <> "" Then
                                     Using Writer As New StreamWriter(st, True) 'true=挿入、falseは上書き
                                         Writer.Write(s & vbCrLf)
 
@@ -101,7 +102,7 @@ Public Class Form1
                                 End If
                             ElseIf strs(0) = "$GPRMC" Then
                                 '未測位だと空なので、空でなければ書き込む
-                                If strs(3) <> "" Then
+                                If strs.Length > 3 AndAlso strs(3) <> "" Then
                                     Using Writer As New StreamWriter(st, True) 'true=挿入、falseは上書き
                                         Writer.Write(s & vbCrLf)
                                     End Using
@@ -121,7 +122,7 @@ Public Class Form1
                             ' the reader.
                             Exit Sub
                         End If
-                    Loop While s IsNot Nothing And numBytesRead < fileLength
+                    Loop While s IsNot Nothing
                 Catch ex As Exception
                     MsgBox("例外が発生しました。")
                 Finally

@@ -10,9 +10,12 @@ Public Class Form1Tests
     Private Const Log As String =
         "$GPGGA,012345,3540.1234,N,13945.1234,E,1,08,1.0,10.0,M,39.0,M,,*47" & vbCrLf &
         "$GPGGA,012346,,,,,0,00,,,M,,M,,*66" & vbCrLf &
+        "$GPGGA,012347" & vbCrLf &
         "$GPGSV,3,1,12,01,40,083,46*70" & vbCrLf &
         "$GPGLL,3540.1234,N,13945.1234,E,012345,A*2C" & vbCrLf &
         "$GPGLL,,,,,012346,V*1F" & vbCrLf &
+        "$GPGLL" & vbCrLf &
+        "$GPRMC,012347,V" & vbCrLf &
         "$GPRMC,012345,A,3540.1234,N,13945.1234,E,0.0,0.0,161226,,,A*6B" & vbCrLf &
         "$GPRMC,012346,V,,,,,,,161226,,,N*55" & vbCrLf
     Private Const Kept As String =
@@ -24,9 +27,9 @@ Public Class Form1Tests
 
     Private ReadOnly Folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
 
-    Private Function WriteLog(name As String) As String
+    Private Function WriteLog(name As String, Optional text As String = Log) As String
         Dim full = Path.Combine(Folder, name)
-        File.WriteAllText(full, Log)
+        File.WriteAllText(full, text)
         Return full
     End Function
 
@@ -40,7 +43,8 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub DropWritesEachFileWithoutTheUnfixedSentences()
-        Dim a = WriteLog("A.NME"), b = WriteLog("B.NME")
+        ' B has LF endings, which the byte count overestimates.
+        Dim a = WriteLog("A.NME"), b = WriteLog("B.NME", String.Concat(Enumerable.Repeat(Log, 20)).Replace(vbCrLf, vbLf))
         Using form As New DropForm()
             Dim held = HeldPosts.Install()
             form.Drop(a, b)
@@ -50,11 +54,11 @@ Public Class Form1Tests
             Assert.Equal(100, form.ProgressBar.Value)
         End Using
         Assert.Equal(Kept, File.ReadAllText(NewOf(a)))
-        Assert.Equal(Kept, File.ReadAllText(NewOf(b)))
+        Assert.Equal(String.Concat(Enumerable.Repeat(Kept, 20)), File.ReadAllText(NewOf(b)))
     End Sub
 
     <Fact>
-    Public Sub DropAppendsToAnExistingNewFile()
+    Public Sub DropReplacesAnExistingNewFile()
         Dim a = WriteLog("A.NME")
         File.WriteAllText(NewOf(a), "earlier" & vbCrLf)
         Using form As New DropForm()
@@ -62,7 +66,7 @@ Public Class Form1Tests
             form.Drop(a)
             Assert.True(held.Done.Wait(Timeout))
         End Using
-        Assert.Equal("earlier" & vbCrLf & Kept, File.ReadAllText(NewOf(a)))
+        Assert.Equal(Kept, File.ReadAllText(NewOf(a)))
     End Sub
 
     <Fact>
