@@ -13,7 +13,7 @@ Public Class Form1
   
     Private Sub Form1_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragEnter
 
-        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
+        If e.Data.GetDataPresent(DataFormats.FileDrop) AndAlso Not BackgroundWorker1.IsBusy Then
             e.Effect = DragDropEffects.Copy
         Else
             e.Effect = DragDropEffects.None
@@ -124,7 +124,7 @@ Public Class Form1
                         End If
                     Loop While s IsNot Nothing
                 Catch ex As Exception
-                    MsgBox("例外が発生しました。")
+                    MsgBox("例外が発生しました。" & vbCrLf & ex.Message)
                 Finally
                     reader.Close()
                 End Try
