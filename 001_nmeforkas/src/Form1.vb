@@ -1,8 +1,7 @@
 Imports System.IO
 Public Class Form1
-    Private a As Integer
     Private Sub Form1_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragDrop
-        Dim f() As String = CType(e.Data.GetData("FileDrop", False), String())
+        Dim f() As String = CType(e.Data.GetData(DataFormats.FileDrop, False), String())
 
         Label1.Text = "変換中"
         Me.Focus()
@@ -44,7 +43,6 @@ Public Class Form1
         Dim fm() As String
         Dim strs() As String
         Dim fi As FileInfo
-        Dim count1 As Integer = 0
         Dim files() As String
         Dim fulls As String '対象のファイル名
         Dim p As Integer
