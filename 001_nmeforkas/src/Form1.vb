@@ -44,7 +44,7 @@ Public Class Form1
         Dim strs() As String
         Dim fi As FileInfo
         Dim files() As String
-        Dim fulls As String '対象のファイル名
+        Dim fileName As String '対象のファイル名
         Dim p As Integer
 
         files = CType(e.Argument, String())
@@ -53,11 +53,11 @@ Public Class Form1
         For i = 0 To files.Length - 1
             Dim fileLength As Long = 0, numBytesRead As Long = 0
             fm = files(i).Split("\".ToCharArray, 100)
-            fulls = fm(fm.Length - 1)
+            fileName = fm(fm.Length - 1)
 
             ' The match is case sensitive, and a name beginning with ".NME" is rejected because
             ' its index is 0.
-            If fulls.IndexOf(".NME") > 0 Then
+            If fileName.IndexOf(".NME") > 0 Then
                 Dim reader As TextReader = My.Computer.FileSystem.OpenTextFileReader(files(i))
                 fi = New FileInfo(files(i))
                 fileLength = fi.Length
